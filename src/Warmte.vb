@@ -95,8 +95,8 @@ Public Class Warmte
             tb.Width = 180
             tb.Orientation = Orientation.Horizontal
         Else
-            tb.Height = 180
             tb.Orientation = Orientation.Vertical
+            tb.Height = 180
         End If
         Me.Controls.Add(tb)
         ' The handler is added on every call, so placing one slider twice would run

@@ -47,6 +47,7 @@ Public Class WarmteTests
                     Dim schuivers = venster.Controls.OfType(Of TrackBar)().ToList()
                     Assert.Equal(4, schuivers.Count)
                     Assert.All(schuivers, Sub(tb) Assert.Equal({0, 100}, {tb.Minimum, tb.Maximum}))
+                    Assert.All(schuivers, Sub(tb) Assert.Equal(180, If(tb.Orientation = Orientation.Horizontal, tb.Width, tb.Height)))
                 Catch ex As Exception
                     fout = ex
                 End Try
