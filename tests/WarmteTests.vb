@@ -91,7 +91,8 @@ Public Class WarmteTests
 
     <Fact>
     Public Sub ElkeSchuiverZetAlleenZijnEigenZijdeOpWaardeMaal255Gedeeld100()
-        Dim zijden = {("TBtempboven", 0, -1), ("TBtemplinks", -1, 0), ("TBtemponder", 11, -1), ("TBtemprechts", -1, 11)}
+        ' The top slider is the job's own test above.
+        Dim zijden = {("TBtemplinks", -1, 0), ("TBtemponder", 11, -1), ("TBtemprechts", -1, 11)}
         For Each zijde In zijden
             Dim venster As New Warmte()
             Schuif(venster, zijde.Item1, 40)
